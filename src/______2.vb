@@ -82,8 +82,10 @@ Partial Module CodeAlg
 	End Sub
 
     Sub Окно10КнопкаРассчитать0_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' Events raised while the project is still initializing are ignored.
-        If RunProj.isINITIALIZATED Then
+        ' Events raised while the project is still initializing, and clicks while the voltage or
+        ' capacity field holds no number, are ignored.
+        If RunProj.isINITIALIZATED OrElse Not Double.TryParse(RunProj.GetObjFromUniqName("Окно1.ТекстНап").Props.Text, Nothing) _
+        OrElse Not Double.TryParse(RunProj.GetObjFromUniqName("Окно1.ТекстЕмк").Props.Text, Nothing) Then
         Else
             Dim ee As New PropertysSobyt(Окно10КнопкаРассчитать0.MyObj, e, Nothing, "Клик")
 

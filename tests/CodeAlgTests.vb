@@ -60,6 +60,14 @@ Public Class CodeAlgTests
 		Assert.Equal(54.5, CDbl(Obj("ТекстРасст").Text), 1)
 		Assert.Equal("Нормальный режим", Obj("Надпись5").Text)
 		Assert.Equal(Color.FromArgb(128, 255, 0), Obj("Надпись5").BackColor)
+		' A field without a number, empty or a lone separator, leaves the results as they were.
+		For Each field In {"ТекстНап", "ТекстЕмк"}
+			Obj(field).Text = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+			Raise(Obj("КнопкаРассчитать"), "OnClick", EventArgs.Empty)
+			Obj(field).Text = ""
+			Raise(Obj("КнопкаРассчитать"), "OnClick", EventArgs.Empty)
+		Next
+		Assert.Equal(1200, CDbl(Obj("ТекстЭнергия").Text))
 	End Sub
 
 	<Theory>
