@@ -66,6 +66,7 @@ Public Class CodeAlgTests
 			Raise(Obj("КнопкаРассчитать"), "OnClick", EventArgs.Empty)
 			Obj(field).Text = ""
 			Raise(Obj("КнопкаРассчитать"), "OnClick", EventArgs.Empty)
+			Obj(field).Text = "1"
 		Next
 		Assert.Equal(1200, CDbl(Obj("ТекстЭнергия").Text))
 	End Sub
