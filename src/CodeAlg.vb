@@ -1,4 +1,4 @@
-' The start: the rest of CodeAlg, whose event handlers stand in ______2.vb.
+' The start: the rest of CodeAlg, whose event handlers stand in CodeAlg.Handlers.vb.
 Partial Module CodeAlg
 
 	Public RunProj As New Proekt
