@@ -56,7 +56,7 @@ Partial Module CodeAlg
 		If DaOrNet(Окно10Окно10.Props.MainForm ) Then
 			' Set before Application.Exit so that the FormClosing handlers of other open windows
 			' see isCLOSING and take the exit branch instead of cancelling.
-			proj.isCLOSING = True
+			RunProj.isCLOSING = True
 			Application.Exit()
 		End If
 	End Sub
@@ -71,7 +71,7 @@ Partial Module CodeAlg
 			' Only the main form, or any form once the application is closing, lets the close go
 			' through. Other forms are hidden and the close is cancelled, so the same instance can
 			' be shown again.
-			If UCase(Окно10Окно10.Props.MainForm )= UCase(Trans("Да", False, False, False, False)) Or proj.isCLOSING Then
+			If UCase(Окно10Окно10.Props.MainForm )= UCase(Trans("Да", False, False, False, False)) Or RunProj.isCLOSING Then
 				Окно10Окно10.Hide()
 				Application.Exit()
 			Else
@@ -179,7 +179,7 @@ Partial Module CodeAlg
 
 	Sub _Полезные_объекты0_Полезные_объекты0_DisposedEnd(ByVal sender As Object, ByVal e As System.EventArgs)
 		If DaOrNet(_Полезные_объекты0_Полезные_объекты0.Props.MainForm ) Then
-			proj.isCLOSING = True
+			RunProj.isCLOSING = True
 			Application.Exit()
 		End If
 	End Sub
@@ -189,7 +189,7 @@ Partial Module CodeAlg
 		If DaOrNet(_Полезные_объекты0_Полезные_объекты0.Props.ForbidClose) Then
 			e.Cancel = True
 		Else
-			If UCase(_Полезные_объекты0_Полезные_объекты0.Props.MainForm )= UCase(Trans("Да", False, False, False, False)) Or proj.isCLOSING Then
+			If UCase(_Полезные_объекты0_Полезные_объекты0.Props.MainForm )= UCase(Trans("Да", False, False, False, False)) Or RunProj.isCLOSING Then
 				_Полезные_объекты0_Полезные_объекты0.Hide()
 				Application.Exit()
 			Else

@@ -3,13 +3,6 @@ Partial Module CodeAlg
 
 	Public RunProj As New Proekt
 
-	' The generated code names the one project object both RunProj and proj.
-	Public ReadOnly Property proj As Proekt
-		Get
-			Return RunProj
-		End Get
-	End Property
-
 	Sub Main()
 		SozdatObjekty()
 		System.Windows.Forms.Application.Run(Окно10Окно10)

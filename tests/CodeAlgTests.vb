@@ -43,7 +43,7 @@ Public Class CodeAlgTests
 		RemoveHandler System.Windows.Forms.Application.Idle, closeWhenIdle
 		Assert.Equal({False, False, True, True, True, True, True, True, True, True}, shown.ToArray())
 		Assert.IsType(Of runM)(Obj("Память1"))
-		Assert.True(Окно10Окно10.IsDisposed And proj.isCLOSING)
+		Assert.True(Окно10Окно10.IsDisposed And RunProj.isCLOSING)
 	End Sub
 
 	<Fact>
@@ -141,7 +141,7 @@ Public Class CodeAlgTests
 		' The main window hides and ends the program, which closes the other windows.
 		Окно10Окно10.Props.ForbidClose = "Нет"
 		Окно10Окно10.Close()
-		Assert.True(Окно10Окно10.IsDisposed And poleznye.IsDisposed And proj.isCLOSING)
+		Assert.True(Окно10Окно10.IsDisposed And poleznye.IsDisposed And RunProj.isCLOSING)
 	End Sub
 
 End Class
